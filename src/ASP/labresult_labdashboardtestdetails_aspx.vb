@@ -7,6 +7,7 @@ Namespace ASP
     <System.Runtime.CompilerServices.CompilerGlobalScope()>
     Public Class labresult_labdashboardtestdetails_aspx
         Inherits Global.LabResult_LabDashboardTestDetails
+        Implements System.Web.SessionState.IRequiresSessionState
 
         Private Shared __initialized As Boolean
         Private Shared __stringResource As Object
