@@ -9,22 +9,22 @@ Public Class PageTests
     Private ReadOnly HoCode As String = "T" & Guid.NewGuid().ToString("N").Substring(0, 10)
     Private ReadOnly OtherHoCode As String = "U" & Guid.NewGuid().ToString("N").Substring(0, 10)
 
-    Private Sub Sql(ByVal text As String)
+    Private Sub Sql(ByVal text As String, ByVal ParamArray values() As Object)
         Using connection As New NpgsqlConnection("Host=127.0.0.1;Database=labdash;Username=labdash;Password=labdash")
             connection.Open()
             Using command As New NpgsqlCommand(text, connection)
-                command.Parameters.AddWithValue("ho", HoCode)
-                command.Parameters.AddWithValue("other", OtherHoCode)
+                For i = 0 To values.Length - 1
+                    command.Parameters.AddWithValue("p" & i, values(i))
+                Next
                 command.ExecuteNonQuery()
             End Using
         End Using
     End Sub
 
     ' Adds a test accepted the given minutes ago by the database's clock.
-    Private Sub AddTest(ByVal hoParameter As String, ByVal bmNo As String, ByVal minutesAgo As Integer, ByVal resulted As Boolean)
-        Sql("INSERT INTO LAB_TEST (HO_CODE, BM_NO, PT_NO, PTC_PTNAME, PDC_DESC, ACCPTDATE, RESULTDATE) VALUES (@" & hoParameter &
-            ", '" & bmNo & "', 'PT-" & bmNo & "', 'Name " & bmNo & "', 'CBC', LOCALTIMESTAMP - INTERVAL '" & minutesAgo & " minutes', " &
-            If(resulted, "LOCALTIMESTAMP", "NULL") & ")")
+    Private Sub AddTest(ByVal hospital As String, ByVal bmNo As String, ByVal minutesAgo As Integer, ByVal resulted As Boolean)
+        Sql("INSERT INTO LAB_TEST (HO_CODE, BM_NO, PT_NO, PTC_PTNAME, PDC_DESC, ACCPTDATE, RESULTDATE) VALUES (@p0, @p1, 'PT-' || @p1, " &
+            "'Name ' || @p1, 'CBC', LOCALTIMESTAMP - @p2 * INTERVAL '1 minute', CASE WHEN @p3 THEN LOCALTIMESTAMP END)", hospital, bmNo, minutesAgo, resulted)
     End Sub
 
     ' Opens the page as a user does: sent to the stand-in's sign-in form, then back to the page.
@@ -43,10 +43,10 @@ Public Class PageTests
 
     <Fact>
     Public Sub BandListsOnlyTheHospitalsUnresultedTestsInIt()
-        AddTest("ho", "IN", 150, False)
-        AddTest("ho", "DONE", 150, True)
-        AddTest("other", "OTHER", 150, False)
-        AddTest("ho", "LATER", 210, False)
+        AddTest(HoCode, "IN", 150, False)
+        AddTest(HoCode, "DONE", 150, True)
+        AddTest(OtherHoCode, "OTHER", 150, False)
+        AddTest(HoCode, "LATER", 210, False)
         Dim html = Open("gtTwoHrs")
         Dim row = Cells(html)
         Assert.Equal({"1", "IN", "PT-IN", "Name IN", "CBC"}, row.Take(5))
@@ -65,13 +65,13 @@ Public Class PageTests
 
     <Fact>
     Public Sub UnknownTypeShowsTheHeaderAndNoRows()
-        AddTest("ho", "IN", 150, False)
+        AddTest(HoCode, "IN", 150, False)
         Dim html = Open("gtSixHrs")
         Assert.Contains("<th>Delay</th>", html)
         Assert.Empty(Cells(html))
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        Sql("DELETE FROM LAB_TEST WHERE HO_CODE IN (@ho, @other)")
+        Sql("DELETE FROM LAB_TEST WHERE HO_CODE IN (@p0, @p1)", HoCode, OtherHoCode)
     End Sub
 End Class
