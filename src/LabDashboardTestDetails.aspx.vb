@@ -21,7 +21,7 @@ Partial Class LabResult_LabDashboardTestDetails
             Case "gtOneHrs"
                 If objData.Rows.Count > 0 Then
                     Dim results() As DataRow
-                    results = objData.Select("[DELAYTIMEINHR] > 1 AND [DELAYTIMEINHR] < 2")
+                    results = objData.Select("[DELAYTIMEINHR] > 1 AND [DELAYTIMEINHR] <= 2")
                     ' CopyToDataTable throws on an empty row set, so it is called only when the
                     ' filter matched something.
                     If results.Count > 0 Then
@@ -33,7 +33,7 @@ Partial Class LabResult_LabDashboardTestDetails
             Case "gtTwoHrs"
                 If objData.Rows.Count > 0 Then
                     Dim results() As DataRow
-                    results = objData.Select("[DELAYTIMEINHR] > 2 AND [DELAYTIMEINHR] < 3")
+                    results = objData.Select("[DELAYTIMEINHR] > 2 AND [DELAYTIMEINHR] <= 3")
                     If results.Count > 0 Then
                         resultTable = results.CopyToDataTable
                     End If
@@ -42,7 +42,7 @@ Partial Class LabResult_LabDashboardTestDetails
             Case "gtThreeHrs"
                 If objData.Rows.Count > 0 Then
                     Dim results() As DataRow
-                    results = objData.Select("[DELAYTIMEINHR] > 3 AND [DELAYTIMEINHR] < 4")
+                    results = objData.Select("[DELAYTIMEINHR] > 3 AND [DELAYTIMEINHR] <= 4")
                     If results.Count > 0 Then
                         resultTable = results.CopyToDataTable
                     End If
@@ -51,7 +51,7 @@ Partial Class LabResult_LabDashboardTestDetails
             Case "gtFourHrs"
                 If objData.Rows.Count > 0 Then
                     Dim results() As DataRow
-                    results = objData.Select("[DELAYTIMEINHR] > 4 AND [DELAYTIMEINHR] < 5")
+                    results = objData.Select("[DELAYTIMEINHR] > 4 AND [DELAYTIMEINHR] <= 5")
                     If results.Count > 0 Then
                         resultTable = results.CopyToDataTable
                     End If
@@ -90,6 +90,11 @@ Partial Class LabResult_LabDashboardTestDetails
                 ' This is the fractional part of the hour value; for example, 2.75 minus 2 leaves
                 ' 0.75.
                 dMinutes = CType(sDelayinHr, Double) - CType(sHr(0), Double)
+                ' Minutes that round up to 60 are carried into the hour, so 2.995 shows "3 hr 0 m".
+                If CType(dMinutes * 60, Integer) = 60 Then
+                    sHr(0) = CType(sHr(0), Integer) + 1
+                    dMinutes = 0
+                End If
 
                 sDelayTime = Math.Abs(CType(sHr(0), Integer)) & " hr "
 

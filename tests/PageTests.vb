@@ -22,7 +22,7 @@ Public Class PageTests
     End Sub
 
     ' Adds a test accepted the given minutes ago by the database's clock.
-    Private Sub AddTest(ByVal hospital As String, ByVal bmNo As String, ByVal minutesAgo As Integer, ByVal resulted As Boolean)
+    Private Sub AddTest(ByVal hospital As String, ByVal bmNo As String, ByVal minutesAgo As Double, ByVal resulted As Boolean)
         Sql("INSERT INTO LAB_TEST (HO_CODE, BM_NO, PT_NO, PTC_PTNAME, PDC_DESC, ACCPTDATE, RESULTDATE) VALUES (@p0, @p1, 'PT-' || @p1, " &
             "'Name ' || @p1, 'CBC', LOCALTIMESTAMP - @p2 * INTERVAL '1 minute', CASE WHEN @p3 THEN LOCALTIMESTAMP END)", hospital, bmNo, minutesAgo, resulted)
     End Sub
@@ -53,6 +53,12 @@ Public Class PageTests
         Assert.Equal("2 hr 30 m", row(6))
         Assert.Equal(7, row.Length)
         Assert.Contains("window.print()", html)
+    End Sub
+
+    <Fact>
+    Public Sub DelayRoundingUpToAWholeHourCarriesIntoTheHour()
+        AddTest(HoCode, "EDGE", 179.7, False)
+        Assert.Equal("3 hr 0 m", Cells(Open("gtTwoHrs"))(6))
     End Sub
 
     <Fact>
