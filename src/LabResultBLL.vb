@@ -1,5 +1,3 @@
-Imports Npgsql
-
 Namespace Cylaza.Sysatro.CAS.Domain
     Public Class LabResultBLL
         ' The hospital's accepted lab tests that have no result yet, with the hours since

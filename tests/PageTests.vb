@@ -1,5 +1,3 @@
-Imports Npgsql
-
 ' Runs against the site and database that "bash site.sh test" brings up.
 Public Class PageTests
     Implements IDisposable
