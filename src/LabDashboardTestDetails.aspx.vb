@@ -78,7 +78,7 @@ Partial Class LabResult_LabDashboardTestDetails
                 Dim sDelayTime As String
                 Dim sDelayinHr As String
                 Dim sDelayinMin As String
-                Dim dMinutes As Double
+                Dim dHourFraction As Double
 
                 sDelayinHr = drDelay("DELAYTIMEINHR").ToString.Trim()
 
@@ -89,11 +89,11 @@ Partial Class LabResult_LabDashboardTestDetails
 
                 ' This is the fractional part of the hour value; for example, 2.75 minus 2 leaves
                 ' 0.75.
-                dMinutes = CType(sDelayinHr, Double) - CType(sHr(0), Double)
+                dHourFraction = CType(sDelayinHr, Double) - CType(sHr(0), Double)
                 ' Minutes that round up to 60 are carried into the hour, so 2.995 shows "3 hr 0 m".
-                If CType(dMinutes * 60, Integer) = 60 Then
+                If CType(dHourFraction * 60, Integer) = 60 Then
                     sHr(0) = CType(sHr(0), Integer) + 1
-                    dMinutes = 0
+                    dHourFraction = 0
                 End If
 
                 sDelayTime = Math.Abs(CType(sHr(0), Integer)) & " hr "
@@ -101,7 +101,7 @@ Partial Class LabResult_LabDashboardTestDetails
 
 
                 ' Continuing the example, 0.75 times 60 gives 45, so the row shows "2 hr 45 m".
-                sDelayinMin = Math.Abs(CType(dMinutes * 60, Integer)) & " m"
+                sDelayinMin = Math.Abs(CType(dHourFraction * 60, Integer)) & " m"
 
                 sDelayTime = sDelayTime & sDelayinMin
 
