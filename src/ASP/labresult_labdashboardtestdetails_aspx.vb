@@ -93,24 +93,13 @@ Namespace ASP
         <DebuggerNonUserCode()>
         Private Function __BuildControl__control2() As HtmlHead
             Dim head As New HtmlHead("head")
-            Dim pageTitle As HtmlTitle = __BuildControl__control3()
-            Dim styleLink As HtmlLink
-            Dim recordLink As HtmlLink
-            Dim nsLink As HtmlLink
-            Dim labLink As HtmlLink
-            Dim jqueryLink As HtmlLink
             Dim parser As IParserAccessor = head
-            parser.AddParsedSubObject(pageTitle)
-            styleLink = __BuildControl__control4()
-            parser.AddParsedSubObject(styleLink)
-            recordLink = __BuildControl__control5()
-            parser.AddParsedSubObject(recordLink)
-            nsLink = __BuildControl__control6()
-            parser.AddParsedSubObject(nsLink)
-            labLink = __BuildControl__control7()
-            parser.AddParsedSubObject(labLink)
-            jqueryLink = __BuildControl__control8()
-            parser.AddParsedSubObject(jqueryLink)
+            parser.AddParsedSubObject(__BuildControl__control3())
+            parser.AddParsedSubObject(__BuildControl__control4())
+            parser.AddParsedSubObject(__BuildControl__control5())
+            parser.AddParsedSubObject(__BuildControl__control6())
+            parser.AddParsedSubObject(__BuildControl__control7())
+            parser.AddParsedSubObject(__BuildControl__control8())
             ' The static head markup is read from the page's string resource at offset 0 for 1997
             ' characters. The header template's chunk starts at 1997, where this one ends, so both
             ' offsets must change together with the resource.
@@ -195,13 +184,11 @@ Namespace ASP
             Dim form As New HtmlForm()
             form1 = form
             form.ID = "form1"
-            Dim repeater As Repeater
             Dim parser As IParserAccessor = form
             ' btnPrint is plain markup with no server-side handler, so clicking it never posts
             ' back to this page.
             parser.AddParsedSubObject(New LiteralControl(vbCrLf & "    <div style=""float: right; margin: 1%;"">" & vbCrLf & "        <div class=""NewButton"" id=""btnPrint"">" & vbCrLf & "            <img src=""../img/print.png"" alt="""" width=""16"" />" & vbCrLf & "            Print" & vbCrLf & "        </div>" & vbCrLf & "    </div>" & vbCrLf & "    "))
-            repeater = __BuildControlRpttest()
-            parser.AddParsedSubObject(repeater)
+            parser.AddParsedSubObject(__BuildControlRpttest())
             parser.AddParsedSubObject(New LiteralControl(vbCrLf & "    "))
             Return form
         End Function
@@ -211,15 +198,11 @@ Namespace ASP
             ' This runs before the tree is built, so the culture it sets is the one used when
             ' times and numbers are formatted at bind time.
             InitializeCulture()
-            Dim head As HtmlHead
-            Dim form As HtmlForm
             Dim parser As IParserAccessor = __ctrl
             parser.AddParsedSubObject(New LiteralControl(vbCrLf & vbCrLf & "<!DOCTYPE html PUBLIC ""-//W3C//DTD XHTML 1.0 Transitional//EN"" ""http://www.w3.org/TR/xhtml1/DTD/xhtml1-transitional.dtd"">" & vbCrLf & "<html xmlns=""http://www.w3.org/1999/xhtml"">" & vbCrLf))
-            head = __BuildControl__control2()
-            parser.AddParsedSubObject(head)
+            parser.AddParsedSubObject(__BuildControl__control2())
             parser.AddParsedSubObject(New LiteralControl(vbCrLf & "<body>" & vbCrLf & "    "))
-            form = __BuildControlform1()
-            parser.AddParsedSubObject(form)
+            parser.AddParsedSubObject(__BuildControlform1())
             parser.AddParsedSubObject(New LiteralControl(vbCrLf & "</body>" & vbCrLf & "</html>" & vbCrLf))
         End Sub
 
